@@ -70,11 +70,11 @@ Public Class MRD_missingchart_printpreview
                     sbDetail.AppendLine(("<tr>"))
                     sbDetail.AppendLine("<td class='TableData' style='width:2%;'>" & iSl & "</td>")
                     sbDetail.AppendLine("<td class='TableData' style='height:20px; width:auto;width:12%;'>" & objGen.GetDateString(dtRow("chd_out"), "dd/MM/yyyy hh:mm:ss tt") & "</td>")
-                    sbDetail.AppendLine("<td class='TableData' style='width:12%;'>" & dtRow("typ").ToString & "</td>")
-                    sbDetail.AppendLine("<td class='TableData' style='width:12%;'>" & dtRow("pt_no").ToString & "</td>")
-                    sbDetail.AppendLine("<td class='TableData' style='width:22%;'>" & dtRow("ptc_ptname").ToString & "</td>")
-                    sbDetail.AppendLine("<td class='TableData' style='width:20%;'>" & dtRow("dctr_name").ToString & ", " & dtRow("descr").ToString & "</td>")
-                    sbDetail.AppendLine("<td class='TableData' style='width:20%;'>" & dtRow("RSC_DESC").ToString & "</td>")
+                    sbDetail.AppendLine("<td class='TableData' style='width:12%;'>" & Server.HtmlEncode(dtRow("typ").ToString) & "</td>")
+                    sbDetail.AppendLine("<td class='TableData' style='width:12%;'>" & Server.HtmlEncode(dtRow("pt_no").ToString) & "</td>")
+                    sbDetail.AppendLine("<td class='TableData' style='width:22%;'>" & Server.HtmlEncode(dtRow("ptc_ptname").ToString) & "</td>")
+                    sbDetail.AppendLine("<td class='TableData' style='width:20%;'>" & Server.HtmlEncode(dtRow("dctr_name").ToString) & ", " & Server.HtmlEncode(dtRow("descr").ToString) & "</td>")
+                    sbDetail.AppendLine("<td class='TableData' style='width:20%;'>" & Server.HtmlEncode(dtRow("RSC_DESC").ToString) & "</td>")
                 Next
                 sbDetail.AppendLine(("   </table>"))
             End If
@@ -126,12 +126,12 @@ Public Class MRD_missingchart_printpreview
                     sbDetail.AppendLine(("<tr>"))
                     sbDetail.AppendLine("<td class='TableData' style='width:2%;'>" & iSl & "</td>")
                     sbDetail.AppendLine("<td class='TableData' style='height:20px; width:12%;'>" & objGen.GetDateString(dtRow("chd_out"), "dd/MM/yyyy hh:mm:ss tt") & "</td>")
-                    sbDetail.AppendLine("<td class='TableData' style='width:12%;'>" & dtRow("typ").ToString & "</td>")
-                    sbDetail.AppendLine("<td class='TableData' style='width:12%;'>" & dtRow("pt_no").ToString & "</td>")
-                    sbDetail.AppendLine("<td class='TableData' style='white-space: normal; word-break: break-word;width:22%;'>" & dtRow("ptc_ptname").ToString & "</td>")
-                    sbDetail.AppendLine("<td class='TableData' style='width:20%;'>" & dtRow("descr").ToString & "</td>")
+                    sbDetail.AppendLine("<td class='TableData' style='width:12%;'>" & Server.HtmlEncode(dtRow("typ").ToString) & "</td>")
+                    sbDetail.AppendLine("<td class='TableData' style='width:12%;'>" & Server.HtmlEncode(dtRow("pt_no").ToString) & "</td>")
+                    sbDetail.AppendLine("<td class='TableData' style='white-space: normal; word-break: break-word;width:22%;'>" & Server.HtmlEncode(dtRow("ptc_ptname").ToString) & "</td>")
+                    sbDetail.AppendLine("<td class='TableData' style='width:20%;'>" & Server.HtmlEncode(dtRow("descr").ToString) & "</td>")
                     If Not IsDBNull(dtRow("reason")) Then
-                        sbDetail.AppendLine("<td class='TableData' style='width:20%;'>" & dtRow("reason").ToString & "</td>")
+                        sbDetail.AppendLine("<td class='TableData' style='width:20%;'>" & Server.HtmlEncode(dtRow("reason").ToString) & "</td>")
                     Else
                         sbDetail.AppendLine("<td class='TableData' style='width:20%;'></td>")
                     End If

@@ -9,12 +9,12 @@ Public Class MissingChartPageTests
             objCon.Open()
             Dim objCmd As New NpgsqlCommand("DELETE FROM chart_detail WHERE pt_no LIKE 'T_'; DELETE FROM patient WHERE pt_no LIKE 'T_';" &
                 " DELETE FROM doctor WHERE do_code LIKE 'TD_'; DELETE FROM reason WHERE rsc_code = 'TR1';" &
-                " INSERT INTO patient VALUES ('T1', 'Evan'), ('T2', 'Alan'), ('T3', 'Bob'), ('T4', 'Dina'), ('T5', 'Carol');" &
+                " INSERT INTO patient VALUES ('T1', 'Evan'), ('T2', 'Alan'), ('T3', 'Bob'), ('T4', 'Dina'), ('T5', 'Carol <Jr>');" &
                 " INSERT INTO doctor VALUES ('TD1', 'Dr One'), ('TD2', 'Dr Two'); INSERT INTO reason VALUES ('TR1', 'Ward round');" &
                 " INSERT INTO chart_detail (pt_no, typ, do_code, descr, rsc_code, chd_out, chd_in) VALUES" &
                 " ('T1', 'OP', 'TD1', 'Clinic', 'TR1', '2001-03-01 09:00', NULL), ('T2', 'IP', 'TD2', 'Ward', NULL, '2001-03-10 23:30', NULL)," &
                 " ('T3', 'OP', 'TD1', 'Back', NULL, '2001-03-05 10:00', '2001-03-06 10:00'), ('T4', 'OP', 'TD1', 'Late', NULL, '2001-03-11 00:00', NULL)," &
-                " ('T5', 'IP', 'TD1', 'Theatre', NULL, '2001-03-07 15:00', NULL)", objCon)
+                " ('T5', 'IP', 'TD1', 'Theatre <2>', NULL, '2001-03-07 15:00', NULL)", objCon)
             objCmd.ExecuteNonQuery()
         End Using
     End Sub
@@ -36,6 +36,7 @@ Public Class MissingChartPageTests
         Assert.Contains("Period: 01/03/2001 to 10/03/2001", sHTML)
         Assert.Contains("01/03/2001 09:00:00 AM", sHTML)
         Assert.Contains("'>Ward round</td>", sHTML)
+        Assert.Contains("'>Carol &lt;Jr&gt;</td>", sHTML)
     End Sub
 
     <Fact>
@@ -48,7 +49,7 @@ Public Class MissingChartPageTests
         Dim sHTML As String = GetSignedIn("Page=MissingChartListSelDoc&DoCode=TD1" & sPeriod)
         Assert.Equal("T1,T5", Rows(sHTML))
         Assert.Contains("Period: 01/03/2001 to 10/03/2001", sHTML)
-        Assert.Contains("'>Dr One, Theatre</td>", sHTML)
+        Assert.Contains("'>Dr One, Theatre &lt;2&gt;</td>", sHTML)
     End Sub
 
     <Theory>
