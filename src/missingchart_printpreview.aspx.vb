@@ -78,8 +78,6 @@ Public Class MRD_missingchart_printpreview
                 Next
                 sbDetail.AppendLine(("   </table>"))
             End If
-            Dim collector As New StringWriter()
-            Dim writer As New HtmlTextWriter(collector)
             sHTML = sHTML.Replace("[Details]", sbDetail.ToString)
             PrintAreaDiv.InnerHtml = sHTML
         Catch ex As Exception
@@ -138,8 +136,6 @@ Public Class MRD_missingchart_printpreview
                 Next
                 sbDetail.AppendLine(("   </table>"))
             End If
-            Dim collector As New StringWriter()
-            Dim writer As New HtmlTextWriter(collector)
             sHTML = sHTML.Replace("[Details]", sbDetail.ToString)
             PrintAreaDiv.InnerHtml = sHTML
         Catch ex As Exception
