@@ -37,8 +37,6 @@ Public Class MRD_missingchart_printpreview
 
             Dim sFDate As String = Request("Fromdate")
             Dim sTdate As String = Request("Todate")
-            Dim sFrom As String = ""
-            Dim sTo As String = ""
             Dim objBLLMRD As New MRDBLL
             Dim dtData As New DataTable
             Dim sbDetail As New StringBuilder
