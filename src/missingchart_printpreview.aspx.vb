@@ -1,7 +1,6 @@
 Imports Cylaza.Sysatro.CAS.Domain
 Imports System.IO
 Imports System.Web
-Imports System.Web.UI
 Imports System.Data
 Imports System.Text
 
